@@ -1,6 +1,6 @@
 <Runtime.Serialization.DataContract()>
 Public Class USStateBrief
-    Inherits ITSC.Core.DomainModel.DomainEntity(Of Integer)
+    Inherits BELNOVIK.Core.DomainModel.DomainEntity(Of Integer)
     <Runtime.Serialization.DataMember()>
     Public Property id As Integer = -1
     <Runtime.Serialization.DataMember()>

@@ -4,7 +4,7 @@ Imports GARROLIX.Identity
 
 Namespace DTO
 ''' <summary>
-''' Only Username is bound to IIdentityPerson.
+''' UserID and Username are bound to IIdentityPerson.
 ''' </summary>
 <DataContract()> _
 Public Class DirectoryPersonPersistDTO
@@ -29,7 +29,7 @@ Public Class DirectoryPersonPersistDTO
     ''' -1 is the default UserID.
     ''' </summary>
     <DataMember()> _
-    Public Property UserID() As Integer = -1
+    Public Property UserID() As Integer = -1 Implements IIdentityPerson.UserID
 
     <DataMember()> _
     Public Property PhotoID() As Nullable(Of Integer)

@@ -14,7 +14,7 @@ Namespace DTO
         ''' UserID has no DataMember, so it is never serialized and keeps the type default after
         ''' deserialization.
         ''' </summary>
-        Public Property UserID As Integer = -1
+        Public Property UserID As Integer = -1 Implements IIdentityPerson.UserID
         <DataMember()>
         Public Property PhotoID As Integer? = Nothing
         <DataMember()>

@@ -42,7 +42,7 @@ Namespace DTO
         ''' <summary>
         ''' No DataMember attribute, so UserID does not travel with the serialized DTO.
         ''' </summary>
-        Public Property UserID As Integer
+        Public Property UserID As Integer Implements IIdentityPerson.UserID
 
         ''' <summary>
         ''' Nullable so that a missing photo is Nothing rather than a sentinel number.

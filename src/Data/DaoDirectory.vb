@@ -1,4 +1,4 @@
-Imports ITSC.Core.Data
+Imports BELNOVIK.Core.Data
 
 Namespace Data
     ''' <summary>

@@ -10,7 +10,7 @@ Namespace DataMappers
     ''' DirectoryAddressTypeDTO.
     ''' </summary>
     Public Class DirectoryAddressTypeDTOMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         Private m_isInitialized As Boolean
 
@@ -37,7 +37,7 @@ Namespace DataMappers
             m_ordinal_isActive = reader.GetOrdinal("isActive")
             m_ordinal_sortIndex = reader.GetOrdinal("sortIndex")
         End Sub
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

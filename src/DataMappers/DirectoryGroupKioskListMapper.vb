@@ -1,6 +1,6 @@
 Imports GARROLIX.Directory.DTO
 Imports System.Data
-Imports ITSC.Core.Data.Mappers
+Imports BELNOVIK.Core.Data.Mappers
 
 Namespace DataMappers
 

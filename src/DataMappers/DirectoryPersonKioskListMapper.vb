@@ -2,7 +2,7 @@ Imports GARROLIX.Directory.DirectoryConstants
 Imports GARROLIX.Directory.DTO
 Imports GARROLIX.Directory.DataMappers
 Imports System.Data
-Imports ITSC.Core.Data.Mappers
+Imports BELNOVIK.Core.Data.Mappers
 
 Namespace DataMappers
 

@@ -9,19 +9,19 @@ Namespace DataMappers
     ''' </summary>
     ''' <remarks></remarks>
     Friend Class OperationalAreaListingMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         ''' <summary>
         ''' Obtained once in the constructor and shared by every Map call on this instance.
         ''' </summary>
-        Private ReadOnly Mapper As ITSC.Core.Data.Mappers.IDataMapper
+        Private ReadOnly Mapper As BELNOVIK.Core.Data.Mappers.IDataMapper
 
         Public Sub New()
 
             Me.Mapper = New DirectoryMapperFactory().GetMapper(GetType(OperationalArea))
         End Sub
 
-        Public Function Map(reader As IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Function Map(reader As IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             ' DirectCast throws InvalidCastException if the inner mapper returns anything other
             ' than an OperationalArea.
             Return New OperationalAreaListing(DirectCast(Me.Mapper.Map(reader), OperationalArea))

@@ -1,6 +1,6 @@
 Imports GARROLIX.Directory.DTO
 Imports GARROLIX.Directory.DTO.OperationalAreaDirectory
-Imports ITSC.Core.Data.Mappers
+Imports BELNOVIK.Core.Data.Mappers
 
 Imports System.Data
 

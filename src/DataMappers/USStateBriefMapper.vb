@@ -1,5 +1,5 @@
 Imports GARROLIX.Directory.DTO
-Imports ITSC.Core.Data.Mappers
+Imports BELNOVIK.Core.Data.Mappers
 Imports System.Data
 
 Namespace DataMappers

@@ -1,4 +1,4 @@
-Imports ITSC.Core.Data.Mappers
+Imports BELNOVIK.Core.Data.Mappers
 Imports GARROLIX.Directory.DTO
 Imports System.Data
 

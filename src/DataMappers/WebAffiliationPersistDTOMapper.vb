@@ -9,7 +9,7 @@ Namespace DataMappers
     ''' visible only inside this assembly.
     ''' </summary>
     Friend Class WebAffiliationPersistDTOMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         Private m_isInitialized As Boolean
 
@@ -38,7 +38,7 @@ Namespace DataMappers
         ''' Ordinals are cached after the first call, so this instance assumes a fixed column
         ''' layout. A NULL column skips its assignment.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

@@ -10,7 +10,7 @@ Namespace DataMappers
     ''' values are NULL.
     ''' </summary>
     Public Class WebGradPersonMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         ''' <summary>
         ''' Becomes true on the first Map call. The column positions found then are reused for every
@@ -96,7 +96,7 @@ Namespace DataMappers
         ''' column leaves its property as the new object holds it. After mapping, NULL and the
         ''' type's default value cannot be told apart.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

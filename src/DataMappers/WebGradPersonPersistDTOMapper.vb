@@ -10,7 +10,7 @@ Namespace DataMappers
     ''' works on result sets that lack those three columns.
     ''' </summary>
     Public Class WebGradPersonPersistDTOMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         ''' <summary>
         ''' Becomes true on the first Map call. The positions found then are reused for all later
@@ -84,7 +84,7 @@ Namespace DataMappers
         ''' Maps the reader's current row, so Read must already have returned true. A NULL column
         ''' leaves its property at the new DTO's value.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

@@ -8,7 +8,7 @@ Namespace DataMappers
     ''' inside this assembly.
     ''' </summary>
     Friend Class WebGroupMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         Private m_isInitialized As Boolean
 
@@ -35,7 +35,7 @@ Namespace DataMappers
             m_ordinal_isActive = reader.GetOrdinal("isActive")
             m_ordinal_sortIndex = reader.GetOrdinal("sortIndex")
         End Sub
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

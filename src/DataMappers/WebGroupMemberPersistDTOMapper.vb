@@ -8,7 +8,7 @@ Namespace DataMappers
     ''' WebGroupMemberPersistDTO.
     ''' </summary>
     Friend Class WebGroupMemberPersistDTOMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         Private m_isInitialized As Boolean
 
@@ -33,7 +33,7 @@ Namespace DataMappers
         ''' <summary>
         ''' A NULL groupID does not fail the mapping. It leaves groupID as the new DTO holds it.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

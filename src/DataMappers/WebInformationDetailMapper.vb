@@ -10,7 +10,7 @@ Namespace DataMappers
     ''' adds google_scholar and reads no job-market or degree columns.
     ''' </summary>
     Public Class WebInformationDetailMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         Private m_isInitialized As Boolean
 
@@ -44,7 +44,7 @@ Namespace DataMappers
         ''' Column positions from the first reader are reused for every call on this instance. A
         ''' NULL column leaves its property unset.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

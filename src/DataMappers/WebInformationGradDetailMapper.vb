@@ -11,7 +11,7 @@ Namespace DataMappers
     ''' settings or approval value.
     ''' </summary>
     Public Class WebInformationGradDetailMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         ''' <summary>
         ''' Once this is true, the ordinals taken from the first reader are reused. Later readers
@@ -58,7 +58,7 @@ Namespace DataMappers
         ''' <summary>
         ''' Reads the current row only. A NULL column leaves its property unset on the new detail.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

@@ -37,7 +37,7 @@ Public Class WebInformationLinkDTOMapper
     Public Function Map(reader As IDataReader) As Object Implements IDataMapper.Map
         If Not m_isInitialized Then InitializeMapper(reader)
 
-        Dim m_WebLink As DTO.WebLinkDTO = New DTO.WebLinkDTO()
+        Dim m_WebLink As WebLinkDTO = New WebLinkDTO()
         With m_WebLink
             If Not reader.IsDBNull(m_ordinal_linkID) Then .linkID = reader.GetInt32(m_ordinal_linkID)
             If Not reader.IsDBNull(m_ordinal_userID) Then .userID = reader.GetInt32(m_ordinal_userID)

@@ -8,7 +8,7 @@ Namespace DataMappers
     ''' Maps one row of linkID, extra, linkText and link into a WebLinkPersistDTO.
     ''' </summary>
     Public Class WebLinkPersistDTOMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         Private m_isInitialized As Boolean
 
@@ -39,7 +39,7 @@ Namespace DataMappers
         ''' Column positions come from the first reader this instance sees. A NULL value leaves its
         ''' DTO member unassigned.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

@@ -11,7 +11,7 @@ Namespace DataMappers
     ''' degree columns.
     ''' </summary>
     Public Class WebPersonPersistDTOMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         ''' <summary>
         ''' Becomes true on the first Map call. From then on, the positions found in that first
@@ -76,7 +76,7 @@ Namespace DataMappers
         ''' <summary>
         ''' Maps the current row only. A NULL column leaves its property as the new DTO holds it.
         ''' </summary>
-        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Overloads Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If

@@ -22,7 +22,7 @@ Namespace Global.GARROLIX.Identity
         ''' <summary>
         ''' No DataMember attribute, so UserID is left out of the serialized contract.
         ''' </summary>
-        Public Property UserID As Integer
+        Public Property UserID As Integer Implements IIdentityPerson.UserID
 
 
         <DataMember()> Public Property LastName As String

@@ -1,5 +1,5 @@
 Imports GARROLIX.Directory
-Imports ITSC.Core.Data
+Imports BELNOVIK.Core.Data
 
 Namespace Global.GARROLIX.Identity.Data
     Public Class DaoIdentity

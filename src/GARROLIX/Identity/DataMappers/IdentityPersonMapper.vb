@@ -1,24 +1,24 @@
 Imports GARROLIX.Directory
 Namespace Global.GARROLIX.Identity.DataMappers
     Public Class IdentityMapperFactory
-        Implements ITSC.Core.Data.Mappers.IDataMapperFactory
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapperFactory
 
-        Public Function GetMapper(ByVal objectType As System.Type) As ITSC.Core.Data.Mappers.IDataMapper _
-    Implements ITSC.Core.Data.Mappers.IDataMapperFactory.GetMapper
+        Public Function GetMapper(ByVal objectType As System.Type) As BELNOVIK.Core.Data.Mappers.IDataMapper _
+    Implements BELNOVIK.Core.Data.Mappers.IDataMapperFactory.GetMapper
             ' This matches on the short type name only, so any type named IdentityPerson gets this
             ' mapper. Every other type falls back to GenericMapper.
             If objectType.Name = GetType(GARROLIX.Identity.IdentityPerson).Name Then
                 Return New IdentityPersonMapper
             End If
 
-            Dim mapper As ITSC.Core.Data.Mappers.IDataMapper
-            mapper = New ITSC.Core.Data.Mappers.GenericMapper(objectType)
+            Dim mapper As BELNOVIK.Core.Data.Mappers.IDataMapper
+            mapper = New BELNOVIK.Core.Data.Mappers.GenericMapper(objectType)
             Return mapper
         End Function
     End Class
 
     Public Class IdentityPersonMapper
-        Implements ITSC.Core.Data.Mappers.IDataMapper
+        Implements BELNOVIK.Core.Data.Mappers.IDataMapper
 
         ''' <summary>
         ''' Column ordinals are read once from the first reader passed to Map and reused afterwards.
@@ -51,7 +51,7 @@ Namespace Global.GARROLIX.Identity.DataMappers
             m_ordinal_sAMAccountName = reader.GetOrdinal("sAMAccountName")
         End Sub
 
-        Public Function Map(ByVal reader As System.Data.IDataReader) As Object Implements ITSC.Core.Data.Mappers.IDataMapper.Map
+        Public Function Map(ByVal reader As System.Data.IDataReader) As Object Implements BELNOVIK.Core.Data.Mappers.IDataMapper.Map
             If Not m_isInitialized Then
                 InitializeMapper(reader)
             End If
