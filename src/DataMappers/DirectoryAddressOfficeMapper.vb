@@ -1,17 +1,23 @@
 Imports GARROLIX.Directory.DTO
 Imports System.Data
-Imports ITSC.Core.Data.Mappers
+Imports BELNOVIK.Core.Data.Mappers
 
 Namespace DataMappers
 
     ''' <summary>
-    ''' Maps one row to a DirectoryAddress using the unnumbered office_ column names. Ordinals are
-    ''' cached from the first reader, so one instance serves one column layout.
+    ''' Maps one row to a DirectoryAddress using the unnumbered column names after a prefix, office_
+    ''' unless another is given. Ordinals are cached from the first reader, so one instance serves
+    ''' one column layout.
     ''' </summary>
     Public Class DirectoryAddressOfficeMapper
         Implements IDataMapper
 
         Private m_isInitialized As Boolean = False
+        Private ReadOnly m_prefix As String
+
+        Public Sub New(Optional ByVal prefix As String = "office_")
+            m_prefix = prefix
+        End Sub
 
         Private m_ordinal_office_city As Int32
         Private m_ordinal_office_state As Int32
@@ -25,11 +31,11 @@ Namespace DataMappers
             m_isInitialized = True
         End Sub
         Public Sub PopulateOrdinals(ByVal reader As System.Data.IDataReader)
-            m_ordinal_office_city = reader.GetOrdinal("office_city")
-            m_ordinal_office_state = reader.GetOrdinal("office_state")
-            m_ordinal_office_postalcode = reader.GetOrdinal("office_postalcode")
-            m_ordinal_office_addressline1 = reader.GetOrdinal("office_addressline1")
-            m_ordinal_office_addressline2 = reader.GetOrdinal("office_addressline2")
+            m_ordinal_office_city = reader.GetOrdinal(m_prefix & "city")
+            m_ordinal_office_state = reader.GetOrdinal(m_prefix & "state")
+            m_ordinal_office_postalcode = reader.GetOrdinal(m_prefix & "postalcode")
+            m_ordinal_office_addressline1 = reader.GetOrdinal(m_prefix & "addressline1")
+            m_ordinal_office_addressline2 = reader.GetOrdinal(m_prefix & "addressline2")
         End Sub
         ''' <summary>
         ''' Always returns an address, even when every column is null. Null parts become empty

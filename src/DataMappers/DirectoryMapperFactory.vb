@@ -1,6 +1,6 @@
 Imports GARROLIX.Directory.DTO
 Imports GARROLIX.Directory.DataMappers
-Imports ITSC.Core.Data.Mappers
+Imports BELNOVIK.Core.Data.Mappers
 
 Namespace DataMappers
 
@@ -22,6 +22,9 @@ Namespace DataMappers
             Select Case objectType.Name
                 Case GetType(DirectoryMedia).Name
                     mapper = New DirectoryMediaMapper()
+
+                Case GetType(DirectoryAddress).Name
+                    mapper = New DirectoryAddressOfficeMapper("")
 
                 Case GetType(DirectoryAddressPersistDTO).Name
                     mapper = New DirectoryAddressPersistDTOMapper()
@@ -109,7 +112,7 @@ Namespace DataMappers
                 ' Any type not listed gets a GenericMapper built for that type. Add a Case only
                 ' when a type needs its own mapper.
                 Case Else
-                    mapper = New ITSC.Core.Data.Mappers.GenericMapper(objectType)
+                    mapper = New BELNOVIK.Core.Data.Mappers.GenericMapper(objectType)
             End Select
 
             Return mapper
