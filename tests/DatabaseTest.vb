@@ -32,6 +32,14 @@ Public MustInherit Class DatabaseTest
         End Using
     End Function
 
+    ''' <summary>
+    ''' An AD.users row: display name "First Last", mail account@example.edu.
+    ''' </summary>
+    Protected Sub AddPerson(userID As Integer, account As String, lastName As String, firstName As String, Optional enabled As Boolean = True, Optional web As Boolean = True, Optional kiosk As Boolean = True)
+        Exec("INSERT INTO [AD.users] (userID, sAMAccountName, lastName, firstName, displayName, mail, isEnabled, showOnGARROLIXWeb, showOnKiosk) VALUES (@p0, @p1, @p2, @p3, @p3 || ' ' || @p2, @p1 || '@example.edu', @p4, @p5, @p6)",
+             userID, account, lastName, firstName, enabled, web, kiosk)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         IO.Directory.Delete(Root, True)
     End Sub
