@@ -186,7 +186,7 @@ Namespace Data
                 Dim action As String = clause.Groups("action").Value.Trim()
                 If Not clause.Groups("not").Success Then
                     ' WHEN MATCHED THEN UPDATE SET t.a = ..., b = ...: SQLite names the set columns unqualified.
-                    Dim assignments As String = Regex.Replace(Regex.Replace(action, "^UPDATE\s+SET\s+", "", Options), "(^|,)\s*" & Regex.Escape(t) & "\.", "$1 ")
+                    Dim assignments As String = Regex.Replace(Regex.Replace(action, "^UPDATE\s+SET\s+", "", Options), "(^|,)\s*" & Regex.Escape(t) & "\.", "$1 ", Options)
                     actions.Add(String.Format("UPDATE {0} AS {1} SET {2} FROM merge_source AS {3} WHERE ({4}){5}", target, t, assignments, s, onCondition, condition))
                 ElseIf clause.Groups("by").Value.Equals("SOURCE", StringComparison.OrdinalIgnoreCase) Then
                     actions.Insert(0, String.Format("DELETE FROM {0} AS {1} WHERE NOT EXISTS (SELECT 1 FROM merge_source AS {2} WHERE {3}){4}", target, t, s, onCondition, condition))
