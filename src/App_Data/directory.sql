@@ -4,18 +4,18 @@
 -- In the views, office addresses are those of addressTypeID 1, office phones those of
 -- phoneNumberTypeID 1 and mobile phones those of phoneNumberTypeID 2; numbered slots follow sortIndex.
 
-CREATE TABLE [AD.users] (userID INTEGER PRIMARY KEY, sAMAccountName TEXT, lastName TEXT, firstName TEXT, middleName TEXT,
-    displayName TEXT, mail TEXT, isEnabled INTEGER NOT NULL DEFAULT 1, showOnGARROLIXWeb INTEGER NOT NULL DEFAULT 1,
-    showOnKiosk INTEGER NOT NULL DEFAULT 1);
+CREATE TABLE [AD.users] (userID INTEGER PRIMARY KEY, sAMAccountName TEXT COLLATE NOCASE, lastName TEXT COLLATE NOCASE,
+    firstName TEXT COLLATE NOCASE, middleName TEXT COLLATE NOCASE, displayName TEXT COLLATE NOCASE, mail TEXT,
+    isEnabled INTEGER NOT NULL DEFAULT 1, showOnGARROLIXWeb INTEGER NOT NULL DEFAULT 1, showOnKiosk INTEGER NOT NULL DEFAULT 1);
 
 CREATE TABLE [Directory.profiles] (userID INTEGER PRIMARY KEY, drabezoEduSSN TEXT, photoID INTEGER, spouse TEXT, faxNumber TEXT,
     title TEXT, web_groupID INTEGER, tmUpdate TEXT);
 CREATE TABLE [Directory.campus] (userID INTEGER PRIMARY KEY, drabezoEduPVI TEXT, drabezoEduHRSEmplid TEXT, drabezoEduISISEmplid TEXT,
     tmUpdate TEXT);
 CREATE TABLE [Directory.addressTypes] (addressTypeID INTEGER UNIQUE, descr TEXT, isActive INTEGER, sortIndex INTEGER);
-CREATE TABLE [Directory.addresses] (addressID INTEGER PRIMARY KEY, userID INTEGER NOT NULL, addressTypeID INTEGER, addressLine1 TEXT,
+CREATE TABLE [Directory.addresses] (addressID INTEGER PRIMARY KEY AUTOINCREMENT, userID INTEGER NOT NULL, addressTypeID INTEGER, addressLine1 TEXT,
     addressLine2 TEXT, addressLine3 TEXT, city TEXT, state TEXT, postalCode TEXT, country TEXT, sortIndex INTEGER, tmUpdate TEXT);
-CREATE TABLE [Directory.phoneNumbers] (phoneNumberID INTEGER PRIMARY KEY, userID INTEGER NOT NULL, phoneNumberTypeID INTEGER,
+CREATE TABLE [Directory.phoneNumbers] (phoneNumberID INTEGER PRIMARY KEY AUTOINCREMENT, userID INTEGER NOT NULL, phoneNumberTypeID INTEGER,
     number TEXT, sortIndex INTEGER, tmUpdate TEXT);
 CREATE TABLE [Directory.media] (mediaID INTEGER PRIMARY KEY, descr TEXT, sortIndex INTEGER, isActive INTEGER, notes TEXT);
 CREATE TABLE [Directory.media_users] (userID INTEGER NOT NULL, mediaID INTEGER NOT NULL, PRIMARY KEY (userID, mediaID));
@@ -25,8 +25,8 @@ CREATE TABLE [Directory.web_groups] (groupID INTEGER PRIMARY KEY, descr TEXT, is
 
 CREATE TABLE [WIP.profiles] (userID INTEGER PRIMARY KEY, interests TEXT, personalWeb TEXT, narrative TEXT, education TEXT,
     officeHours TEXT, onLeave TEXT, google_scholar TEXT, showPhoto INTEGER, showEmail INTEGER, cv BLOB, tmUpdate TEXT);
-CREATE TABLE [WIP.affiliations] (affID INTEGER PRIMARY KEY, userID INTEGER NOT NULL, title TEXT, organization TEXT, sortIndex INTEGER);
-CREATE TABLE [WIP.links] (linkID INTEGER PRIMARY KEY, userID INTEGER NOT NULL, extra TEXT, linkText TEXT, link TEXT, sortIndex INTEGER,
+CREATE TABLE [WIP.affiliations] (affID INTEGER PRIMARY KEY AUTOINCREMENT, userID INTEGER NOT NULL, title TEXT, organization TEXT, sortIndex INTEGER);
+CREATE TABLE [WIP.links] (linkID INTEGER PRIMARY KEY AUTOINCREMENT, userID INTEGER NOT NULL, extra TEXT, linkText TEXT, link TEXT, sortIndex INTEGER,
     tmAdd TEXT DEFAULT CURRENT_TIMESTAMP);
 CREATE TABLE [WIP.groupMembers] (userID INTEGER NOT NULL, groupID INTEGER NOT NULL, attribute TEXT, PRIMARY KEY (userID, groupID));
 CREATE TABLE [WIP.degrees] (degreeID INTEGER PRIMARY KEY, descr TEXT, isActive INTEGER, sortIndex INTEGER);
@@ -46,9 +46,9 @@ CREATE TABLE [Research.people] (userID INTEGER NOT NULL, topicID INTEGER NOT NUL
 CREATE TABLE [Instruction.courses] (courseID INTEGER PRIMARY KEY, title TEXT);
 CREATE TABLE [Instruction.courseInstructors] (userID INTEGER NOT NULL, courseID INTEGER NOT NULL, PRIMARY KEY (userID, courseID));
 
--- us_states and addressTypes are written with their key, as SQL Server's identity columns would number
--- them: a key that is not positive becomes the row's number, which SCOPE_IDENTITY() (last_insert_rowid)
--- returns; a positive key is kept and becomes the row's number too.
+-- The project's INSERTs into us_states and addressTypes give the key too. These triggers keep a positive
+-- key as the row's key and rowid; a key that is not positive is replaced by the new row's rowid, which
+-- SCOPE_IDENTITY() (last_insert_rowid) returns.
 CREATE TRIGGER [Lookup.us_states_number] AFTER INSERT ON [Lookup.us_states] BEGIN
     UPDATE [Lookup.us_states] SET id = CASE WHEN NEW.id > 0 THEN NEW.id ELSE rowid END,
         rowid = CASE WHEN NEW.id > 0 THEN NEW.id ELSE rowid END WHERE rowid = NEW.rowid;
