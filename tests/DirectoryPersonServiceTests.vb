@@ -42,7 +42,9 @@ Public Class DirectoryPersonServiceTests
         Exec("INSERT INTO [Directory.addresses] (userID, addressTypeID, addressLine1, city, state, postalCode, sortIndex) VALUES (1, 1, '3 Elm St', 'Springfield', 'IL', '62701', 20)")
         Exec("INSERT INTO [WIP.affiliations] (userID, title, organization, sortIndex) VALUES (1, 'Editor', NULL, 20), (1, NULL, 'CEPR', 30), (1, 'Member', 'AEA', 40)")
         Dim person As DirectoryPerson = m_service.GetPerson(1)
-        Assert.Equal("210 Taylor Hall", person.OfficeAddress.Single().AddressLine1)
+        Assert.Equal({"210 Taylor Hall", "3 Elm St"}, person.OfficeAddress.Select(Function(a) a.AddressLine1))
+        Exec("UPDATE [Directory.addresses] SET city = NULL WHERE addressLine1 = '210 Taylor Hall'")
+        Assert.Equal("3 Elm St", m_service.GetPerson(1).OfficeAddress.Single().AddressLine1)
         Assert.Equal({"NBER", "AEA"}, person.Affiliations.Select(Function(a) a.Organization))
     End Sub
 

@@ -160,9 +160,9 @@ Namespace DataMappers
                     If Not reader.IsDBNull(m_ordinal_office_state(ctr)) Then state = reader.GetString(m_ordinal_office_state(ctr))
                     If Not reader.IsDBNull(m_ordinal_office_postalcode(ctr)) Then postalcode = reader.GetString(m_ordinal_office_postalcode(ctr))
 
-                    ' A slot becomes an address only when all five parts are non-empty. A slot
-                    ' with a blank second line, or any other blank part, is left out entirely.
-                    If Not String.IsNullOrEmpty(addr1) And Not String.IsNullOrEmpty(addr2) And Not String.IsNullOrEmpty(city) And Not String.IsNullOrEmpty(state) And Not String.IsNullOrEmpty(postalcode) Then
+                    ' A slot becomes an address only when its first line, city, state and postal
+                    ' code are non-empty; the second line is optional.
+                    If Not String.IsNullOrEmpty(addr1) And Not String.IsNullOrEmpty(city) And Not String.IsNullOrEmpty(state) And Not String.IsNullOrEmpty(postalcode) Then
                         .OfficeAddress.Add(New DirectoryAddress(addr1, addr2, city, state, postalcode))
                     End If
                 Next ctr

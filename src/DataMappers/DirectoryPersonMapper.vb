@@ -133,7 +133,7 @@ Public Class DirectoryPersonMapper
                     addressPostal = reader.GetString(m_ordinal_office_postalcode(iAddr))
                 End If
 
-                If Not String.IsNullOrEmpty(addressLine1) And Not String.IsNullOrEmpty(addressLine2) And Not String.IsNullOrEmpty(addressCity) And Not String.IsNullOrEmpty(addressState) And Not String.IsNullOrEmpty(addressPostal) Then
+                If Not String.IsNullOrEmpty(addressLine1) And Not String.IsNullOrEmpty(addressCity) And Not String.IsNullOrEmpty(addressState) And Not String.IsNullOrEmpty(addressPostal) Then
                     .OfficeAddress.Add(New DirectoryAddress(addressLine1, addressLine2, addressCity, addressState, addressPostal))
                 End If
             Next
