@@ -114,6 +114,7 @@ Public Class WebCVServiceTests
         service.Delete(1)
         Assert.False(service.HasCV(1))
         Assert.Equal(1L, Exec("SELECT COUNT(*) FROM [WIP.profiles]"))
+        Assert.Null(service.GetCV(1))
     End Sub
 End Class
 

@@ -19,12 +19,12 @@ Public Class WebCVService
     End Sub
 
     ''' <summary>
-    ''' Returns the stored CV bytes from WIP.profiles for the user.
+    ''' Returns the stored CV bytes from WIP.profiles for the user, or Nothing when none is stored.
     ''' </summary>
     Public Function GetCV(userID As Integer) As Byte()
         Dim cmd As IDbCommand = dao.GetDbCommand("SELECT cv FROM WIP.profiles WHERE userID=@userID;")
         cmd.Parameters.Add(dao.CreateParameter("@userID", userID))
-        Return CType(dao.ExecuteScalar(cmd), Byte())
+        Return TryCast(dao.ExecuteScalar(cmd), Byte())
     End Function
     ''' <summary>
     ''' Tests for the CV in SQL so the file bytes are not transferred; the CASE yields 0 or 1, which
