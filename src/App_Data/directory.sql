@@ -12,7 +12,7 @@ CREATE TABLE [Directory.profiles] (userID INTEGER PRIMARY KEY, drabezoEduSSN TEX
     title TEXT, web_groupID INTEGER, tmUpdate TEXT);
 CREATE TABLE [Directory.campus] (userID INTEGER PRIMARY KEY, drabezoEduPVI TEXT, drabezoEduHRSEmplid TEXT, drabezoEduISISEmplid TEXT,
     tmUpdate TEXT);
-CREATE TABLE [Directory.addressTypes] (addressTypeID INTEGER UNIQUE, descr TEXT, isActive INTEGER, sortIndex INTEGER);
+CREATE TABLE [Directory.addressTypes] (addressTypeID INTEGER PRIMARY KEY, descr TEXT, isActive INTEGER, sortIndex INTEGER);
 CREATE TABLE [Directory.addresses] (addressID INTEGER PRIMARY KEY AUTOINCREMENT, userID INTEGER NOT NULL, addressTypeID INTEGER, addressLine1 TEXT,
     addressLine2 TEXT, addressLine3 TEXT, city TEXT, state TEXT, postalCode TEXT, country TEXT, sortIndex INTEGER, tmUpdate TEXT);
 CREATE TABLE [Directory.phoneNumbers] (phoneNumberID INTEGER PRIMARY KEY AUTOINCREMENT, userID INTEGER NOT NULL, phoneNumberTypeID INTEGER,
@@ -37,7 +37,7 @@ CREATE TABLE [DeptAdmin.opAreas] (opAreaID INTEGER PRIMARY KEY, descr TEXT, sort
 CREATE TABLE [DeptAdmin.opAreaMembers] (userID INTEGER NOT NULL, opAreaID INTEGER NOT NULL, responsibilities TEXT,
     PRIMARY KEY (userID, opAreaID));
 
-CREATE TABLE [Lookup.us_states] (id INTEGER UNIQUE, name TEXT, abbreviation TEXT, country TEXT, type TEXT, sort INTEGER, status TEXT,
+CREATE TABLE [Lookup.us_states] (id INTEGER PRIMARY KEY, name TEXT, abbreviation TEXT, country TEXT, type TEXT, sort INTEGER, status TEXT,
     occupied TEXT, notes TEXT, fips_state TEXT, assoc_press TEXT, standard_federal_region TEXT, census_region TEXT,
     census_region_name TEXT, census_division TEXT, census_division_name TEXT, circuit_court TEXT);
 
@@ -45,18 +45,6 @@ CREATE TABLE [Research.people] (userID INTEGER NOT NULL, topicID INTEGER NOT NUL
 
 CREATE TABLE [Instruction.courses] (courseID INTEGER PRIMARY KEY, title TEXT);
 CREATE TABLE [Instruction.courseInstructors] (userID INTEGER NOT NULL, courseID INTEGER NOT NULL, PRIMARY KEY (userID, courseID));
-
--- The project's INSERTs into us_states and addressTypes give the key too. These triggers keep a positive
--- key as the row's key and rowid; a key that is not positive is replaced by the new row's rowid, which
--- SCOPE_IDENTITY() (last_insert_rowid) returns.
-CREATE TRIGGER [Lookup.us_states_number] AFTER INSERT ON [Lookup.us_states] BEGIN
-    UPDATE [Lookup.us_states] SET id = CASE WHEN NEW.id > 0 THEN NEW.id ELSE rowid END,
-        rowid = CASE WHEN NEW.id > 0 THEN NEW.id ELSE rowid END WHERE rowid = NEW.rowid;
-END;
-CREATE TRIGGER [Directory.addressTypes_number] AFTER INSERT ON [Directory.addressTypes] BEGIN
-    UPDATE [Directory.addressTypes] SET addressTypeID = CASE WHEN NEW.addressTypeID > 0 THEN NEW.addressTypeID ELSE rowid END,
-        rowid = CASE WHEN NEW.addressTypeID > 0 THEN NEW.addressTypeID ELSE rowid END WHERE rowid = NEW.rowid;
-END;
 
 CREATE VIEW [Directory.vwPeople_edit] AS
 SELECT users.userID, users.sAMAccountName, users.lastName, users.firstName, users.middleName, users.displayName, users.mail,

@@ -372,7 +372,7 @@ Namespace Persistence
 #Region "Insert"
         Private Sub Insert(ByRef entity As DirectoryAddressTypeDTO)
             Dim sql As String
-            sql = "INSERT INTO [Directory].[addressTypes] (addressTypeID, descr, isActive, sortIndex) VALUES (@addressTypeID, @descr, @isActive, @sortIndex);"
+            sql = "INSERT INTO [Directory].[addressTypes] (descr, isActive, sortIndex) VALUES (@descr, @isActive, @sortIndex);"
             ' Runs in the same batch so ExecuteScalar returns the identity value from this insert.
             sql &= "SELECT SCOPE_IDENTITY();"
             Dim command As IDbCommand = dao.GetDbCommand(sql)

@@ -33,11 +33,11 @@ Namespace Persistence
         End Sub
 
         ''' <summary>
-        ''' The row is written with the DTO's id, and the result of SELECT SCOPE_IDENTITY() is then
-        ''' stored in UniqueID.
+        ''' The database numbers the row, and the result of SELECT SCOPE_IDENTITY() is then stored
+        ''' in UniqueID.
         ''' </summary>
         Private Sub Insert(ByRef entity As DTO.USStateDTO)
-            Dim sql As String = "INSERT INTO [Lookup].[us_states] (id, name, abbreviation, country, type, sort, status, occupied, notes, fips_state, assoc_press, standard_federal_region, census_region, census_region_name, census_division, census_division_name, circuit_court) VALUES (@id, @name, @abbreviation, @country, @type, @sort, @status, @occupied, @notes, @fips_state, @assoc_press, @standard_federal_region, @census_region, @census_region_name, @census_division, @census_division_name, @circuit_court);"
+            Dim sql As String = "INSERT INTO [Lookup].[us_states] (name, abbreviation, country, type, sort, status, occupied, notes, fips_state, assoc_press, standard_federal_region, census_region, census_region_name, census_division, census_division_name, circuit_court) VALUES (@name, @abbreviation, @country, @type, @sort, @status, @occupied, @notes, @fips_state, @assoc_press, @standard_federal_region, @census_region, @census_region_name, @census_division, @census_division_name, @circuit_court);"
             sql &= "SELECT SCOPE_IDENTITY();"
             Dim command As System.Data.IDbCommand = dao.GetDbCommand(sql)
             SetCommonParameters(command, entity)
