@@ -15,8 +15,7 @@ Public Class DirectoryPhotoGroupKioskList
             Return m_people
         End Get
         Private Set(p As IList(Of DirectoryPersonKioskPhoto))
-            ' Assigning People always throws; fill the list the getter returns instead.
-            Throw New NotImplementedException()
+            m_people = p
         End Set
     End Property
 

@@ -31,6 +31,7 @@ Public Class DirectoryPersonKioskServiceTests
         Assert.Equal({1}, groups(0).People.Select(Function(p) p.UserID))
         Assert.Equal({2, 1}, groups(1).People.Select(Function(p) p.UserID))
         Assert.Equal("210", groups(1).People(1).Office)
+        Assert.Equal({2, 1}, RoundTrip(groups)(1).People.Select(Function(p) p.UserID))
     End Sub
 
     <Fact> Public Sub GetTaylorPhotoByGroupsListsOnlyPeopleWithAPhoto()
@@ -42,7 +43,20 @@ Public Class DirectoryPersonKioskServiceTests
             Assert.Equal(11, person.PhotoID)
             Assert.Equal("Jane Doe", person.DisplayName)
         Next
+        Assert.Equal(11, RoundTrip(groups)(0).People.Single().PhotoID)
     End Sub
+
+    ''' <summary>
+    ''' What a client of the service receives: the value written and read back by DataContractSerializer.
+    ''' </summary>
+    Private Shared Function RoundTrip(Of T)(value As T) As T
+        Dim serializer As New Runtime.Serialization.DataContractSerializer(GetType(T))
+        Using stream As New IO.MemoryStream()
+            serializer.WriteObject(stream, value)
+            stream.Position = 0
+            Return CType(serializer.ReadObject(stream), T)
+        End Using
+    End Function
 
     <Fact> Public Sub GetPersonReadsOneKioskPersonWithOfficePhoneAndAddress()
         Dim person = m_service.GetPerson(1)
