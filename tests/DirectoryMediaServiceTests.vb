@@ -66,6 +66,12 @@ Public Class OperationalAreaServiceTests
         Assert.Equal({2, 1}, listings(0).People.Select(Function(p) p.UserID))
         Assert.Equal({"", "Help desk"}, listings(0).People.Select(Function(p) p.Attribute))
         Assert.Equal("Checks", listings(1).People.Single().Attribute)
+
+        Exec("UPDATE [DeptAdmin.opAreas] SET sortIndex = 10")
+        Exec("INSERT INTO [DeptAdmin.opAreaMembers] (userID, opAreaID) VALUES (2, 1)")
+        listings = service.GetListingsWeb()
+        Assert.Equal({"Payroll", "IT"}, listings.Select(Function(a) a.Description))
+        Assert.Equal({2, 1}, listings(0).People.Select(Function(p) p.UserID))
     End Sub
 
     <Fact> Public Sub MemberSaveMakesThePersonsAreasTheListAndKeepsOtherPeoples()

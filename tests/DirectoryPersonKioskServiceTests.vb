@@ -46,6 +46,21 @@ Public Class DirectoryPersonKioskServiceTests
         Assert.Equal(11, RoundTrip(groups)(0).People.Single().PhotoID)
     End Sub
 
+    <Fact> Public Sub GroupsSharingASortIndexAreEachListedOnceWithAllTheirPeople()
+        AddPerson(5, "bbaker", "Baker", "Bea")
+        AddPerson(6, "qquill", "Quill", "Quin")
+        Exec("INSERT INTO [Directory.profiles] (userID, photoID) VALUES (5, 15), (6, 16)")
+        Exec("INSERT INTO [Directory.groups] (groupID, descr, abbrev, sortIndex, onKiosk) VALUES (4, 'Deans', 'DE', 20, 1)")
+        Exec("INSERT INTO [Directory.groupMembers] (userID, groupID) VALUES (5, 4), (6, 4)")
+        Dim groups = m_service.GetTaylorPeopleByGroups()
+        Assert.Equal({"Faculty", "Staff", "Deans"}, groups.Select(Function(g) g.Description))
+        Assert.Equal({2, 1}, groups(1).People.Select(Function(p) p.UserID))
+        Assert.Equal({5, 6}, groups(2).People.Select(Function(p) p.UserID))
+        Dim photos = m_service.GetTaylorPhotoByGroups()
+        Assert.Equal({"Faculty", "Staff", "Deans"}, photos.Select(Function(g) g.Description))
+        Assert.Equal({5, 6}, photos(2).People.Select(Function(p) p.UserID))
+    End Sub
+
     ''' <summary>
     ''' What a client of the service receives: the value written and read back by DataContractSerializer.
     ''' </summary>

@@ -24,7 +24,7 @@ Public Class DirectoryPersonKioskService
     Public Function GetTaylorPeopleByGroups() As IList(Of DirectoryGroupKioskList)
         ' One row per group membership, so a person in several kiosk groups is listed under each
         ' of them.
-        Dim cmd As IDbCommand = dao.GetDbCommand("SELECT people.[userID],[lastName],[firstName],[middleName],[displayName],[office_addressline1_1], grp.descr, grp.groupID, grp.abbrev, grp.sortIndex FROM [Directory].[vwPeopleKiosk] AS people INNER JOIN Directory.groupMembers AS gmem ON gmem.userID=people.userID INNER JOIN Directory.groups AS grp ON gmem.groupID=grp.groupID WHERE grp.onKiosk=1 AND people.isEnabled=1 AND people.showOnKiosk=1 ORDER BY grp.sortIndex, people.lastName, people.firstName;")
+        Dim cmd As IDbCommand = dao.GetDbCommand("SELECT people.[userID],[lastName],[firstName],[middleName],[displayName],[office_addressline1_1], grp.descr, grp.groupID, grp.abbrev, grp.sortIndex FROM [Directory].[vwPeopleKiosk] AS people INNER JOIN Directory.groupMembers AS gmem ON gmem.userID=people.userID INNER JOIN Directory.groups AS grp ON gmem.groupID=grp.groupID WHERE grp.onKiosk=1 AND people.isEnabled=1 AND people.showOnKiosk=1 ORDER BY grp.sortIndex, grp.groupID, people.lastName, people.firstName;")
         Dim groupMapper As IDataMapper = MapperFactory.GetMapper(GetType(DirectoryGroupKioskList))
         Dim personMapper As IDataMapper = MapperFactory.GetMapper(GetType(DirectoryPersonKioskList))
 
@@ -38,7 +38,7 @@ Public Class DirectoryPersonKioskService
         Using reader As IDataReader = cmd.ExecuteReader()
             While reader.Read()
                 ' Grouping relies on rows of one group arriving together; ordering by sortIndex
-                ' keeps them adjacent only while each kiosk group has its own sortIndex.
+                ' and then groupID keeps them adjacent even when groups share a sortIndex.
                 If id <> reader("groupID") Then
                     group = DirectCast(groupMapper.Map(reader), DirectoryGroupKioskList)
                     id = reader("groupID")
@@ -55,7 +55,7 @@ Public Class DirectoryPersonKioskService
     Public Function GetTaylorPhotoByGroups() As IList(Of DirectoryPhotoGroupKioskList)
         ' Rows without a photoID are dropped, so people without a photo are left out, and a group
         ' whose members have no photos does not appear at all.
-        Dim cmd As IDbCommand = dao.GetDbCommand("SELECT people.[userID],[displayName],[photoID], showPhoto, grp.descr, grp.groupID, grp.abbrev, grp.sortIndex FROM [Directory].[vwPeopleKiosk] AS people INNER JOIN Directory.groupMembers AS gmem ON gmem.userID=people.userID INNER JOIN Directory.groups AS grp ON gmem.groupID=grp.groupID WHERE grp.onKiosk=1 AND people.isEnabled=1 AND people.showOnKiosk=1 AND NOT photoID IS NULL ORDER BY grp.sortIndex, people.lastName, people.firstName;")
+        Dim cmd As IDbCommand = dao.GetDbCommand("SELECT people.[userID],[displayName],[photoID], showPhoto, grp.descr, grp.groupID, grp.abbrev, grp.sortIndex FROM [Directory].[vwPeopleKiosk] AS people INNER JOIN Directory.groupMembers AS gmem ON gmem.userID=people.userID INNER JOIN Directory.groups AS grp ON gmem.groupID=grp.groupID WHERE grp.onKiosk=1 AND people.isEnabled=1 AND people.showOnKiosk=1 AND NOT photoID IS NULL ORDER BY grp.sortIndex, grp.groupID, people.lastName, people.firstName;")
         Dim groupMapper As IDataMapper = MapperFactory.GetMapper(GetType(DirectoryPhotoGroupKioskList))
         Dim personMapper As IDataMapper = MapperFactory.GetMapper(GetType(DirectoryPersonKioskPhoto))
 

@@ -26,7 +26,7 @@ Namespace Services
             ' Inactive media are filtered inside the subquery. A link to inactive media therefore
             ' yields a null mediaID instead of dropping the person.
             Dim sql As String = "SELECT people.*, media.* FROM Directory.[vwPeople] AS people LEFT OUTER JOIN Directory.media_users AS media_users ON people.userID=media_users.userID LEFT OUTER JOIN (SELECT * FROM Directory.media WHERE isActive=1) AS media ON media_users.mediaID = media.mediaID 
-              WHERE people.isEnabled=1 ORDER BY people.lastname, people.firstname;"
+              WHERE people.isEnabled=1 ORDER BY people.lastname, people.firstname, people.userID;"
             Dim command As System.Data.IDbCommand = dao.GetDbCommand(sql)
             Dim people As New List(Of DirectoryPersonMedia)
             Dim mapperMedia As BELNOVIK.Core.Data.Mappers.IDataMapper = MapperFactory.GetMapper(GetType(DirectoryMedia))
@@ -37,8 +37,8 @@ Namespace Services
                 Dim ordPerson As Integer = reader.GetOrdinal("userID")
                 Dim ordMedia As Integer = reader.GetOrdinal("mediaID")
                 Do While reader.Read
-                    ' A new person starts whenever userID differs from the previous row's, so all
-                    ' rows of one person must arrive consecutively.
+                    ' A new person starts whenever userID differs from the previous row's; the
+                    ' ORDER BY ends on userID so all rows of one person arrive consecutively.
                     If (currPerson Is Nothing) OrElse (currPerson.UserID <> reader(ordPerson)) Then 'create the person object
                         currPerson = CType(mapperPerson.Map(reader), DirectoryPersonMedia)
                         people.Add(currPerson)

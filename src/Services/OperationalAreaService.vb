@@ -13,7 +13,7 @@ Public Class OperationalAreaService
         Dim cmd As IDbCommand = dao.GetDbCommand("SELECT oparea.*, users.*, area_members.responsibilities FROM DeptAdmin.opAreas AS oparea INNER JOIN DeptAdmin.opAreaMembers AS area_members ON oparea.opAreaID = area_members.opAreaID
                     INNER JOIN Directory.vwPeople AS users ON area_members.userID = users.userID
                     WHERE oparea.isActive = 1 AND users.showOnGARROLIXWeb=1
-                    ORDER BY oparea.sortIndex, users.lastName, users.firstName")
+                    ORDER BY oparea.sortIndex, oparea.opAreaID, users.lastName, users.firstName")
         Dim ops As New List(Of OperationalAreaListing)()
         Dim opMapper As IDataMapper = MapperFactory.GetMapper(GetType(OperationalAreaListing))
         Dim personMapper As IDataMapper = MapperFactory.GetMapper(GetType(DirectoryPerson))
@@ -32,8 +32,8 @@ Public Class OperationalAreaService
                 ' Every row is mapped as an area, but only the first row of each area is kept and
                 ' later copies are discarded.
                 readOp = DirectCast(opMapper.Map(reader), OperationalAreaListing)
-                ' Rows of one area must be adjacent; the ORDER BY on sortIndex groups them only
-                ' while each active area has its own sortIndex.
+                ' Rows of one area must be adjacent; the ORDER BY on sortIndex and then opAreaID
+                ' groups them even when active areas share a sortIndex.
                 If currOp Is Nothing OrElse currOp.OpAreaID <> readOp.OpAreaID Then
                     currOp = readOp
                     ops.Add(currOp)
