@@ -44,13 +44,16 @@ Namespace Services
             Dim media As New List(Of Short)
             ' The command's connection is opened and closed here rather than by the dao.
             command.Connection.Open()
-            Using reader As IDataReader = command.ExecuteReader
-                Dim ordMedia As Integer = reader.GetOrdinal("mediaID")
-                Do While reader.Read
-                    media.Add(reader.GetInt16(ordMedia))
-                Loop
-            End Using
-            command.Connection.Close()
+            Try
+                Using reader As IDataReader = command.ExecuteReader
+                    Dim ordMedia As Integer = reader.GetOrdinal("mediaID")
+                    Do While reader.Read
+                        media.Add(reader.GetInt16(ordMedia))
+                    Loop
+                End Using
+            Finally
+                command.Connection.Close()
+            End Try
             Return media
         End Function
 

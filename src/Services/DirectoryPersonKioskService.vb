@@ -35,21 +35,24 @@ Public Class DirectoryPersonKioskService
 
         ' Opens the connection only when it is not already open, and closes it after reading.
         If (cmd.Connection.State And System.Data.ConnectionState.Open) <> System.Data.ConnectionState.Open Then cmd.Connection.Open()
-        Using reader As IDataReader = cmd.ExecuteReader()
-            While reader.Read()
-                ' Grouping relies on rows of one group arriving together; ordering by sortIndex
-                ' and then groupID keeps them adjacent even when groups share a sortIndex.
-                If id <> reader("groupID") Then
-                    group = DirectCast(groupMapper.Map(reader), DirectoryGroupKioskList)
-                    id = reader("groupID")
-                    result.Add(group)
-                End If
-                ' The same row feeds both mappers: the group columns for the header and the person
-                ' columns for the entry.
-                group.People.Add(DirectCast(personMapper.Map(reader), DirectoryPersonKioskList))
-            End While
-        End Using
-        If (cmd.Connection.State And System.Data.ConnectionState.Open) = System.Data.ConnectionState.Open Then cmd.Connection.Close()
+        Try
+            Using reader As IDataReader = cmd.ExecuteReader()
+                While reader.Read()
+                    ' Grouping relies on rows of one group arriving together; ordering by sortIndex
+                    ' and then groupID keeps them adjacent even when groups share a sortIndex.
+                    If id <> reader("groupID") Then
+                        group = DirectCast(groupMapper.Map(reader), DirectoryGroupKioskList)
+                        id = reader("groupID")
+                        result.Add(group)
+                    End If
+                    ' The same row feeds both mappers: the group columns for the header and the person
+                    ' columns for the entry.
+                    group.People.Add(DirectCast(personMapper.Map(reader), DirectoryPersonKioskList))
+                End While
+            End Using
+        Finally
+            If (cmd.Connection.State And System.Data.ConnectionState.Open) = System.Data.ConnectionState.Open Then cmd.Connection.Close()
+        End Try
         Return result
     End Function
     Public Function GetTaylorPhotoByGroups() As IList(Of DirectoryPhotoGroupKioskList)
@@ -64,17 +67,20 @@ Public Class DirectoryPersonKioskService
         Dim id As Integer = -1
 
         If (cmd.Connection.State And System.Data.ConnectionState.Open) <> System.Data.ConnectionState.Open Then cmd.Connection.Open()
-        Using reader As IDataReader = cmd.ExecuteReader()
-            While reader.Read()
-                If id <> reader("groupID") Then
-                    group = DirectCast(groupMapper.Map(reader), DirectoryPhotoGroupKioskList)
-                    id = reader("groupID")
-                    result.Add(group)
-                End If
-                group.People.Add(DirectCast(personMapper.Map(reader), DirectoryPersonKioskPhoto))
-            End While
-        End Using
-        If (cmd.Connection.State And System.Data.ConnectionState.Open) = System.Data.ConnectionState.Open Then cmd.Connection.Close()
+        Try
+            Using reader As IDataReader = cmd.ExecuteReader()
+                While reader.Read()
+                    If id <> reader("groupID") Then
+                        group = DirectCast(groupMapper.Map(reader), DirectoryPhotoGroupKioskList)
+                        id = reader("groupID")
+                        result.Add(group)
+                    End If
+                    group.People.Add(DirectCast(personMapper.Map(reader), DirectoryPersonKioskPhoto))
+                End While
+            End Using
+        Finally
+            If (cmd.Connection.State And System.Data.ConnectionState.Open) = System.Data.ConnectionState.Open Then cmd.Connection.Close()
+        End Try
         Return result
     End Function
     Public Function GetPerson(userID As Integer) As DirectoryPersonKiosk

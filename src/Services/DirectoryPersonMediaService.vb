@@ -32,24 +32,27 @@ Namespace Services
             Dim mapperMedia As BELNOVIK.Core.Data.Mappers.IDataMapper = MapperFactory.GetMapper(GetType(DirectoryMedia))
             Dim mapperPerson As BELNOVIK.Core.Data.Mappers.IDataMapper = MapperFactory.GetMapper(GetType(DirectoryPersonMedia))
             command.Connection.Open()
-            Dim currPerson As DirectoryPersonMedia = Nothing
-            Using reader As IDataReader = command.ExecuteReader
-                Dim ordPerson As Integer = reader.GetOrdinal("userID")
-                Dim ordMedia As Integer = reader.GetOrdinal("mediaID")
-                Do While reader.Read
-                    ' A new person starts whenever userID differs from the previous row's; the
-                    ' ORDER BY ends on userID so all rows of one person arrive consecutively.
-                    If (currPerson Is Nothing) OrElse (currPerson.UserID <> reader(ordPerson)) Then 'create the person object
-                        currPerson = CType(mapperPerson.Map(reader), DirectoryPersonMedia)
-                        people.Add(currPerson)
-                    End If
-                    ' A null mediaID comes from the outer joins, and no media is added for it.
-                    If Not reader.IsDBNull(ordMedia) Then 'create the media, otherwise null
-                        currPerson.Media.Add(CType(mapperMedia.Map(reader), DirectoryMedia))
-                    End If
-                Loop
-            End Using
-            command.Connection.Close()
+            Try
+                Dim currPerson As DirectoryPersonMedia = Nothing
+                Using reader As IDataReader = command.ExecuteReader
+                    Dim ordPerson As Integer = reader.GetOrdinal("userID")
+                    Dim ordMedia As Integer = reader.GetOrdinal("mediaID")
+                    Do While reader.Read
+                        ' A new person starts whenever userID differs from the previous row's; the
+                        ' ORDER BY ends on userID so all rows of one person arrive consecutively.
+                        If (currPerson Is Nothing) OrElse (currPerson.UserID <> reader(ordPerson)) Then 'create the person object
+                            currPerson = CType(mapperPerson.Map(reader), DirectoryPersonMedia)
+                            people.Add(currPerson)
+                        End If
+                        ' A null mediaID comes from the outer joins, and no media is added for it.
+                        If Not reader.IsDBNull(ordMedia) Then 'create the media, otherwise null
+                            currPerson.Media.Add(CType(mapperMedia.Map(reader), DirectoryMedia))
+                        End If
+                    Loop
+                End Using
+            Finally
+                command.Connection.Close()
+            End Try
             Return people
         End Function
 

@@ -24,27 +24,30 @@ Public Class OperationalAreaService
         ' Opened unconditionally, so the command's connection must not already be open; ADO.NET
         ' throws when opening an open connection.
         cmd.Connection.Open()
-        Using reader As IDataReader = cmd.ExecuteReader()
-            ' The ordinal is looked up once, before the first Read, because every row has the same
-            ' columns.
-            respIndex = reader.GetOrdinal("responsibilities")
-            While reader.Read()
-                ' Every row is mapped as an area, but only the first row of each area is kept and
-                ' later copies are discarded.
-                readOp = DirectCast(opMapper.Map(reader), OperationalAreaListing)
-                ' Rows of one area must be adjacent; the ORDER BY on sortIndex and then opAreaID
-                ' groups them even when active areas share a sortIndex.
-                If currOp Is Nothing OrElse currOp.OpAreaID <> readOp.OpAreaID Then
-                    currOp = readOp
-                    ops.Add(currOp)
-                End If
-                person = DirectCast(personMapper.Map(reader), DirectoryPerson)
-                ' A NULL responsibility leaves the person's Attribute as the mapper set it.
-                If Not reader.IsDBNull(respIndex) Then person.Attribute = reader.GetString(respIndex)
-                currOp.People.Add(person)
-            End While
-        End Using
-        cmd.Connection.Close()
+        Try
+            Using reader As IDataReader = cmd.ExecuteReader()
+                ' The ordinal is looked up once, before the first Read, because every row has the same
+                ' columns.
+                respIndex = reader.GetOrdinal("responsibilities")
+                While reader.Read()
+                    ' Every row is mapped as an area, but only the first row of each area is kept and
+                    ' later copies are discarded.
+                    readOp = DirectCast(opMapper.Map(reader), OperationalAreaListing)
+                    ' Rows of one area must be adjacent; the ORDER BY on sortIndex and then opAreaID
+                    ' groups them even when active areas share a sortIndex.
+                    If currOp Is Nothing OrElse currOp.OpAreaID <> readOp.OpAreaID Then
+                        currOp = readOp
+                        ops.Add(currOp)
+                    End If
+                    person = DirectCast(personMapper.Map(reader), DirectoryPerson)
+                    ' A NULL responsibility leaves the person's Attribute as the mapper set it.
+                    If Not reader.IsDBNull(respIndex) Then person.Attribute = reader.GetString(respIndex)
+                    currOp.People.Add(person)
+                End While
+            End Using
+        Finally
+            cmd.Connection.Close()
+        End Try
         Return ops
     End Function
 

@@ -17,13 +17,16 @@ Namespace Global.GARROLIX.Instruction.Services
             cmd.Parameters.Add(dao.CreateParameter("@userID", userID))
             Dim courses As New List(Of Integer)
             cmd.Connection.Open()
-            Using reader As IDataReader = cmd.ExecuteReader
-                Dim ordCourse As Integer = reader.GetOrdinal("courseID")
-                Do While reader.Read
-                    courses.Add(reader.GetInt32(ordCourse))
-                Loop
-            End Using
-            cmd.Connection.Close()
+            Try
+                Using reader As IDataReader = cmd.ExecuteReader
+                    Dim ordCourse As Integer = reader.GetOrdinal("courseID")
+                    Do While reader.Read
+                        courses.Add(reader.GetInt32(ordCourse))
+                    Loop
+                End Using
+            Finally
+                cmd.Connection.Close()
+            End Try
             Return courses
         End Function
     End Class
