@@ -33,6 +33,13 @@ Public Class DirectoryAddressServiceTests
         Assert.Equal(saved(1).addressID, service.GetByPersonDTO(1).Single().addressID)
         Assert.Equal("4 Oak St", service.GetByPersonDTO(1).Single().addressLine1)
         Assert.Equal("Adam's office", service.GetByPersonDTO(2).Single().addressLine1)
+
+        Dim homes As IList(Of DirectoryAddressPersistDTO) = service.GetByPersonDTO(1)
+        homes.Add(New DirectoryAddressPersistDTO With {.addressTypeID = 2, .addressLine1 = "5 Pine St"})
+        service.Save(New DirectoryAddressPersistCollection(1, homes))
+        homes = service.GetByPersonDTO(1)
+        service.Save(New DirectoryAddressPersistCollection(1, {homes(1), homes(0)}))
+        Assert.Equal({"5 Pine St", "4 Oak St"}, service.GetByPersonDTO(1).Select(Function(a) a.addressLine1))
     End Sub
 
     <Fact> Public Sub TheLookupListsAreTheActiveTypesAndTheStatesByName()

@@ -323,8 +323,6 @@ Namespace Persistence
                         .Add(dao.CreateParameter(String.Format("@state{0}", i), coll.Addresses(i).state, 255, False))
                         .Add(dao.CreateParameter(String.Format("@postalCode{0}", i), coll.Addresses(i).postalCode, 20, False))
                         .Add(dao.CreateParameter(String.Format("@country{0}", i), coll.Addresses(i).country, 255, False))
-                        ' sortIndex appears only in the insert branch below, so for an existing
-                        ' address a change of list position is not stored.
                         .Add(dao.CreateParameter(String.Format("@sortIndex{0}", i), (i + 1) * 10))
                     Next
                     valueString &= ") AS supl_values(userID, addressID, addressTypeID, addressLine1, addressLine2, addressLine3, city, state, postalCode, country, sortIndex)"
@@ -340,7 +338,7 @@ Namespace Persistence
                 ON TARGET.addressID = SOURCE.addressID
                 WHEN MATCHED THEN
                 UPDATE SET TARGET.addressTypeID=SOURCE.addressTypeID, TARGET.addressLine1=SOURCE.addressLine1, TARGET.addressLine2=SOURCE.addressLine2, TARGET.addressLine3=SOURCE.addressLine3, 
-                    TARGET.city=SOURCE.city, TARGET.state=SOURCE.state, TARGET.postalCode=SOURCE.postalCode, TARGET.country=SOURCE.country, TARGET.tmUpdate=SYSUTCDATETIME() 
+                    TARGET.city=SOURCE.city, TARGET.state=SOURCE.state, TARGET.postalCode=SOURCE.postalCode, TARGET.country=SOURCE.country, TARGET.sortIndex=SOURCE.sortIndex, TARGET.tmUpdate=SYSUTCDATETIME() 
                 WHEN NOT MATCHED BY TARGET THEN
                 INSERT (userID, addressTypeID, addressLine1, addressLine2, addressLine3, city, state, postalCode, country, sortIndex) 
                     VALUES (SOURCE.userID, SOURCE.addressTypeID, SOURCE.addressLine1, SOURCE.addressLine2, SOURCE.addressLine3, SOURCE.city, SOURCE.state, SOURCE.postalCode, SOURCE.country, SOURCE.sortIndex)
