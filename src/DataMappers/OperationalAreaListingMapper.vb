@@ -1,5 +1,5 @@
 Imports System.Data.Common
-Imports ITSC.Library.DomainModel
+Imports BELNOVIK.Core.DomainModel
 Imports GARROLIX.Directory.DTO
 
 

@@ -1,5 +1,4 @@
 Imports GARROLIX.Directory.DTO
-Imports GARROLIX.Directory.DTO.OperationalAreaDirectory
 Imports BELNOVIK.Core.Data.Mappers
 
 Imports System.Data
