@@ -17,7 +17,7 @@ Public Class CVDownload : Implements System.Web.IHttpHandler
         Dim person As Identity.IdentityPerson
 
         If context.Request.QueryString("uniqueID") <> "" Then
-            Dim uniqueID As Integer = Convert.ToInt32(context.Request.QueryString("uniqueID").ToString())
+            Dim uniqueID As Integer = Convert.ToInt32(context.Request.QueryString("uniqueID"))
             fileBytes = webService.GetCV(uniqueID)
             person = personService.GetPerson(uniqueID)
         ElseIf context.Request.QueryString("fac") <> "" Then

@@ -13,8 +13,7 @@ Public Class CVUpload : Implements System.Web.IHttpHandler
 
     Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
 
-        Dim strUniqueID As String = context.Request.QueryString("uniqueID").ToString()
-        Dim uniqueID As Integer = CInt(strUniqueID)
+        Dim uniqueID As Integer = CInt(context.Request.QueryString("uniqueID").ToString())
 
         Dim file As FileUploadDTO = New FileUploadDTO()
 

@@ -14,6 +14,5 @@ Public Class DirectoryMediaUserDTO
     Public Sub New(ByVal user As DTO.DirectoryPersonPersistDTO)
         media = user.Media
         userID = user.UserID
-        Return
     End Sub
 End Class

@@ -8,13 +8,11 @@ Public Class DirectoryPhonePersistCollection
     ''' </summary>
     Sub New(ByVal person As IIdentityPerson, ByVal numbers As IList(Of DirectoryPhonePersistDTO))
         Me.New(person.UserID, numbers)
-        Return
     End Sub
     Sub New(ByVal userID As Integer, ByVal numbers As IList(Of DirectoryPhonePersistDTO))
         Me.UserID = userID
         ' ReadOnlyCollection wraps numbers without copying, so later changes to that list show
         ' through. Nothing throws ArgumentNullException.
         Me.Numbers = New System.Collections.ObjectModel.ReadOnlyCollection(Of DirectoryPhonePersistDTO)(numbers)
-        Return
     End Sub
 End Class

@@ -13,13 +13,11 @@ Public Class OperationalAreaMemberPersistCollection
     ''' </summary>
     Sub New(ByVal person As IIdentityPerson, ByVal members As IList(Of OperationalAreaMemberPersistDTO))
         Me.New(person.UserID, members)
-        Return
     End Sub
     Sub New(ByVal userID As Integer, ByVal members As IList(Of OperationalAreaMemberPersistDTO))
         Me._UserID = userID
         ' The list is wrapped without copying. Nothing throws ArgumentNullException.
         Me._Membership = New ReadOnlyCollection(Of OperationalAreaMemberPersistDTO)(members)
-        Return
     End Sub
     Public ReadOnly Property Membership As IReadOnlyList(Of OperationalAreaMemberPersistDTO)
         Get

@@ -26,7 +26,6 @@ Public Class WebGradProfilePersistDTO
     ''' jobmarket_approval.
     ''' </summary>
     Public Sub New()
-        Return
     End Sub
 
     ''' <summary>
@@ -43,7 +42,6 @@ Public Class WebGradProfilePersistDTO
         Me.jobmarket_paper_title = person.JobMarketPaperTitle
         Me.jobmarket_paper_link = person.JobMarketPaperLink
         Me.jobmarket_approval = person.JobMarketApproval
-        Return
     End Sub
 
 End Class

@@ -10,8 +10,6 @@ Namespace Services
 ''' Loads a person's affiliations from WIP.affiliations and saves them as a collection.
 ''' </summary>
 Public Class WebAffiliationService
-    Private m_persister As WebAffiliationDTOPersister = Nothing
-    Private m_mapperFactory As IDataMapperFactory
 
     ''' <summary>
     ''' Both properties return the underscore-prefixed fields created at construction below.

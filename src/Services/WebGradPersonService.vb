@@ -32,8 +32,7 @@ Namespace Services
             Dim sql As String = "SELECT * FROM Directory.[vwGradPeople_edit] WHERE isEnabled=1 AND userID=@userID;"
             Dim command As System.Data.IDbCommand = dao.GetDbCommand(sql)
             command.Parameters.Add(dao.CreateParameter("@userID", userID))
-            Dim person As DTO.WebGradPersonPersistDTO = dao.GetSingle(Of Directory.DTO.WebGradPersonPersistDTO)(command, MapperFactory)
-            Return person
+            Return dao.GetSingle(Of Directory.DTO.WebGradPersonPersistDTO)(command, MapperFactory)
         End Function
 
         ''' <summary>

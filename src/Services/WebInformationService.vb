@@ -43,8 +43,7 @@ Public Class WebInformationService
                             LEFT OUTER JOIN Directory.profiles AS dir_profile ON dir_profile.userID = users.userID
 	                        WHERE sAMAccountName=@sAMAccountName AND dir_profile.web_groupID = 4;")
         cmd.Parameters.Add(dao.CreateParameter("@sAMAccountName", sAMAccountName, 255, False))
-        Dim info As WebInformationGradDetail = dao.GetSingle(Of WebInformationGradDetail)(cmd, MapperFactory)
-        Return info
+        Return dao.GetSingle(Of WebInformationGradDetail)(cmd, MapperFactory)
     End Function
 End Class
 End Namespace

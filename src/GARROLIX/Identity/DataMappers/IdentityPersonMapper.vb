@@ -11,9 +11,7 @@ Namespace Global.GARROLIX.Identity.DataMappers
                 Return New IdentityPersonMapper
             End If
 
-            Dim mapper As BELNOVIK.Core.Data.Mappers.IDataMapper
-            mapper = New BELNOVIK.Core.Data.Mappers.GenericMapper(objectType)
-            Return mapper
+            Return New BELNOVIK.Core.Data.Mappers.GenericMapper(objectType)
         End Function
     End Class
 
