@@ -1,7 +1,7 @@
 Namespace Persistence
     Public Class WIPPersister
 
-#Region " Fieds "
+#Region " Fields "
 
         Private dao As Data.DaoDirectory
 
